@@ -72,20 +72,13 @@ Module Globals
          ByVal lpPrefixString As String, ByVal wUnique As Integer, _
          ByVal lpTempFileName As String) As Integer
 
-    Public Declare Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lplFileName As String) As Long
     Public Declare Function GetPrivateProfileInt Lib "kernel32" Alias "GetPrivateProfileIntA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal nDefault As Short, ByVal lpFileName As String) As Short
-    Public Declare Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" (ByVal lpApplicationName As String,
-                                           ByVal lpKeyName As String,
-                                           ByVal lpDefault As String,
-                                           ByVal lpReturnedString As String,
-                                           ByVal nSize As Integer,
-                                           ByVal lpFileName As String) As Integer
 
     Public Function GetCurrentLocation()
         Dim sLocation As String = Space(16)
 
         If GetPrivateProfileString("Locations", "Curr", "", sLocation, 16, AppPath & "Default.INI") > 0 Then
-            LocationName = Trim(sLocation) & Chr(34)
+            LocationName = Trim(sLocation)
         Else
             LocationName = ""
         End If
