@@ -193,7 +193,7 @@ MkDirs:
     End Sub
 
     Public Sub CopyFile(sourceFileName, destinationFileName, showUI, onUserCancel)
-        My.Computer.FileSystem.CopyFile(sourceFileName, destinationFileName, showUI, onUserCancel)
+        FileIO.FileSystem.CopyFile(sourceFileName, destinationFileName, showUI, onUserCancel)
 
     End Sub
 

@@ -45,7 +45,7 @@ Public Class SdcardReportFiles
         If SDCardFileMode = 2 Then
             GroupBox1.Text = "Copy from Location:"
             Me.Text = "Copy Setup to SDCard"
-            FileListBox1.Path = SetupFilePath & LocationName & " \ "
+            FileListBox1.Path = SetupFilePath & LocationName & "\"
         Else
             GroupBox1.Text = "Copy to Location:"
             Me.Text = "Copy Files from SDCard"
@@ -162,6 +162,19 @@ DriveError:
     Private Sub FileListBox1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileListBox1.SelectedIndexChanged
         SelectReportStatusLabel.Text = "Select File to Copy"
         Button1.Enabled = True
+    End Sub
+
+    ''' <summary>
+    ''' Location combo box Change Event: the chosen location becomes the current one as on the
+    ''' main window, and in mode 2 its setup files are listed
+    ''' </summary>
+    ''' <param name="sender"></param>
+    ''' <param name="e"></param>
+    ''' <remarks></remarks>
+    Private Sub ComboBox1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox1.SelectedIndexChanged
+        If LoadingSkipUpdates Then Exit Sub
+        Main.ComboBox1.SelectedIndex = ComboBox1.SelectedIndex
+        If SDCardFileMode = 2 Then FileListBox1.Path = SetupFilePath & LocationName & "\"
     End Sub
 
     ''' <summary>
