@@ -28,7 +28,7 @@ Partial Public Class Reports
         'must refresh file list (because it equals just created file)
         ViewFiles.InitExcelFiles()
     End Sub
-    Private Sub FpSpread2_ActiveSheetChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FpSpread2_ActiveSheetChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles FpSpread2.ActiveSheetChanged
         Dim sheetWidth As Integer = 0 : Dim c As Integer : Dim sheetHeight As Integer = 0 : Dim r As Integer
         'adjust width of chart and spread
         For c = 0 To FpSpread2.Sheets(FpSpread2.ActiveSheetIndex).ColumnCount - IIf(FpSpread2.ActiveSheetIndex = 1, 3, 1)
