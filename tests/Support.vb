@@ -11,8 +11,25 @@ Module Support
         Return My.Application.Info.DirectoryPath & "/"
     End Function
 
+    Private Janitor As Timer
+    Private ModalLastTick As New List(Of Form)
+
     ''' <summary>Closes every form and removes Default.INI, the data folders and the SD card's folder, as on a first run.</summary>
     Sub FreshProgramFolder()
+        ' An error in a form's event fails the test instead of waiting in Mono's error dialog.
+        Application.SetUnhandledExceptionMode(UnhandledExceptionMode.ThrowException)
+        ' A dialog that no test answers is closed after five to ten seconds, so the test goes on and fails.
+        If Janitor Is Nothing Then
+            Janitor = New Timer With {.Interval = 5000}
+            AddHandler Janitor.Tick, Sub()
+                                         Dim Modal As List(Of Form) = Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList()
+                                         For Each f As Form In Modal.Intersect(ModalLastTick).ToList()
+                                             f.Close()
+                                         Next
+                                         ModalLastTick = Modal
+                                     End Sub
+            Janitor.Start()
+        End If
         For Each f As Form In New ArrayList(Application.OpenForms)
             f.Close()
         Next
