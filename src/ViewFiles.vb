@@ -25,8 +25,7 @@ Public Class ViewFiles
 
     Sub InitSetupFiles()
         Dim FileName As String
-        ' Holds at most 1001 names (indexes 0 to 1000); a folder with more files throws
-        ' IndexOutOfRangeException.
+        ' Starts with 1001 slots (indexes 0 to 1000) and grows for a folder with more files.
         Dim SetupFile(1000) As String
         Dim count As Integer
         For count = 0 To 1000
@@ -45,6 +44,7 @@ Public Class ViewFiles
             ' Mid is 1-based, and +2 skips the folder path plus its backslash. For the folder
             ' "C:\Setup\Farm" (13 characters), "C:\Setup\Farm\A.txt" becomes "A.txt".
             FileName = Mid(FileName, Len(SetupFilePath & Trim(LocationName)) + 2)
+            If count > UBound(SetupFile) Then ReDim Preserve SetupFile(count)
             SetupFile(count) = FileName
             count = count + 1
         Next
@@ -75,6 +75,7 @@ Public Class ViewFiles
         For Each FileName In My.Computer.FileSystem.GetFiles(ReportFilePath & Trim(LocationName))
             FileName = FileName
             FileName = Mid(FileName, Len(ReportFilePath & Trim(LocationName)) + 2)
+            If count > UBound(ReportFile) Then ReDim Preserve ReportFile(count)
             ReportFile(count) = FileName
             count = count + 1
         Next
@@ -102,6 +103,7 @@ Public Class ViewFiles
         For Each FileName In My.Computer.FileSystem.GetFiles(ExcelFilePath & Trim(LocationName))
             FileName = FileName
             FileName = Mid(FileName, Len(ExcelFilePath & Trim(LocationName)) + 2)
+            If count > UBound(ExcelFile) Then ReDim Preserve ExcelFile(count)
             ExcelFile(count) = FileName
             count = count + 1
         Next
