@@ -129,11 +129,11 @@ DriveError:
         Else
             '   Select Report File Type
             DotPosition = InStr(FileListBox1.SelectedItem, ".")
-            If DotPosition > 0 Then
+            If DotPosition > 1 Then
 
                 ' The character just before the first dot picks the file type: "R" goes to the
-                ' report folder renamed, "S" goes to the setup folder unchanged, and anything else
-                ' is not copied.
+                ' report folder renamed, "S" goes to the setup folder unchanged, and anything else,
+                ' or a name that starts with the dot, is not copied.
                 If Mid(FileListBox1.SelectedItem, DotPosition - 1, 1) = "R" Then
                     nName = ConvertReportFileName(FileListBox1.Path, FileListBox1.SelectedItem)
                     CopyFile(FileListBox1.Path & FileListBox1.SelectedItem, ReportFilePath & LocationName & "\" & nName, myStyle, MyCancel)
