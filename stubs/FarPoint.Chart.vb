@@ -192,11 +192,7 @@ Namespace FarPoint.Win.Spread.Chart
                 _model.PlotAreas.Add(plot)
             End If
             Dim categories = RangeTexts(sheet, ranges(0))
-            Dim valueRanges As New List(Of Global.FarPoint.Win.Spread.Model.CellRange)
-            For k As Integer = 1 To ranges.Length - 1
-                valueRanges.Add(ranges(k))
-            Next
-            For k As Integer = 0 To valueRanges.Count - 1
+            For k As Integer = 0 To ranges.Length - 2
                 Dim series As LineSeries = Nothing
                 If k < plot.Series.Count Then series = TryCast(plot.Series(k), LineSeries)
                 If series Is Nothing Then
@@ -206,7 +202,7 @@ Namespace FarPoint.Win.Spread.Chart
                 series.CategoryNames.Clear()
                 series.CategoryNames.AddRange(categories)
                 series.Values.Clear()
-                For Each t In RangeTexts(sheet, valueRanges(k))
+                For Each t In RangeTexts(sheet, ranges(k + 1))
                     Dim d As Double
                     If Not Global.FarPoint.Win.Spread.SheetView.TryNumber(t, d) Then d = Val(t)
                     series.Values.Add(d)

@@ -155,10 +155,7 @@ Namespace FarPoint.Win.Spread
             SetBar(_vbar, frozen, sheet.RowCount - 1, Math.Max(1, fit), 1, top)
             _vbar.Enabled = sheet.RowCount - frozen > fit
 
-            Dim total As Single = 0
-            For c As Integer = 0 To sheet.ColumnCount - 1
-                If sheet.Columns(c).Visible Then total += sheet.Columns(c).Width
-            Next
+            Dim total As Single = sheet.VisibleWidth()
             Dim viewW = CInt(Width - _vbar.Width - sheet.RowHeader.Columns(0).Width)
             SetBar(_hbar, 0, CInt(Math.Ceiling(total)) - 1, Math.Max(1, viewW), 20, If(_resetScroll, 0, _hbar.Value))
             _hbar.Enabled = total > viewW
@@ -430,10 +427,7 @@ Namespace FarPoint.Win.Spread
             Public Sub PrintPage(sender As Object, e As PrintPageEventArgs)
                 Const Dpi As Single = 200
                 Dim mb = e.MarginBounds
-                Dim totalW As Single = 0
-                For c As Integer = 0 To _sheet.ColumnCount - 1
-                    If _sheet.Columns(c).Visible Then totalW += _sheet.Columns(c).Width
-                Next
+                Dim totalW As Single = _sheet.VisibleWidth()
                 Dim scale As Single = If(totalW > mb.Width, mb.Width / totalW, 1.0F)
                 Dim start = _nextRow
                 Using bmp As New Bitmap(Math.Max(1, CInt(mb.Width * Dpi / 100)), Math.Max(1, CInt(mb.Height * Dpi / 100)))

@@ -202,73 +202,55 @@ Namespace FarPoint.Win.Spread
         Public Property Locked As Boolean
     End Class
 
-    ' Columns of a sheet or of its row header: Columns(c), Columns.Get(c), Columns.Default.
-    Public Class Columns
-        Private ReadOnly _sheet As SheetView
-        Private ReadOnly _list As New List(Of Column)
-        Private ReadOnly _defaultWidth As Single
+    ' Rows or columns of a sheet or of a header: Item(i) and Get(i), made on first use.
+    Public Class Lines(Of T)
+        Private ReadOnly _list As New List(Of T)
+        Private ReadOnly _make As Func(Of T)
 
-        Friend Sub New(sheet As SheetView, count As Integer, defaultWidth As Single)
-            _sheet = sheet : _defaultWidth = defaultWidth
-            Me.Default = New Column(Nothing, defaultWidth)
+        Friend Sub New(count As Integer, make As Func(Of T))
+            _make = make
             Resize(count)
         End Sub
 
-        ' Settings shared by the columns (the designer sets Resizable on the row header's).
-        Public ReadOnly Property [Default] As Column
-
-        Default Public ReadOnly Property Item(index As Integer) As Column
+        Default Public ReadOnly Property Item(index As Integer) As T
             Get
                 Return [Get](index)
             End Get
         End Property
 
-        Public Function [Get](index As Integer) As Column
+        Public Function [Get](index As Integer) As T
             If index < 0 Then Throw New ArgumentOutOfRangeException("index")
-            Do While _list.Count <= index
-                _list.Add(New Column(_sheet, _defaultWidth))
-            Loop
+            If _list.Count <= index Then Resize(index + 1)
             Return _list(index)
         End Function
 
         Friend Sub Resize(count As Integer)
             If _list.Count > count Then _list.RemoveRange(count, _list.Count - count)
             Do While _list.Count < count
-                _list.Add(New Column(_sheet, _defaultWidth))
+                _list.Add(_make())
             Loop
         End Sub
     End Class
 
-    ' Rows of a sheet or of its column header: Rows(r), Rows.Get(r).
-    Public Class Rows
-        Private ReadOnly _sheet As SheetView
-        Private ReadOnly _list As New List(Of Row)
-        Private ReadOnly _defaultHeight As Single
+    ' Columns of a sheet or of its row header: Columns(c), Columns.Get(c), Columns.Default.
+    Public Class Columns
+        Inherits Lines(Of Column)
 
-        Friend Sub New(sheet As SheetView, count As Integer, defaultHeight As Single)
-            _sheet = sheet : _defaultHeight = defaultHeight
-            Resize(count)
+        Friend Sub New(sheet As SheetView, count As Integer, defaultWidth As Single)
+            MyBase.New(count, Function() New Column(sheet, defaultWidth))
+            Me.Default = New Column(Nothing, defaultWidth)
         End Sub
 
-        Default Public ReadOnly Property Item(index As Integer) As Row
-            Get
-                Return [Get](index)
-            End Get
-        End Property
+        ' Settings shared by the columns (the designer sets Resizable on the row header's).
+        Public ReadOnly Property [Default] As Column
+    End Class
 
-        Public Function [Get](index As Integer) As Row
-            If index < 0 Then Throw New ArgumentOutOfRangeException("index")
-            Do While _list.Count <= index
-                _list.Add(New Row(_sheet, _defaultHeight))
-            Loop
-            Return _list(index)
-        End Function
+    ' Rows of a sheet or of its column header: Rows(r), Rows.Get(r).
+    Public Class Rows
+        Inherits Lines(Of Row)
 
-        Friend Sub Resize(count As Integer)
-            If _list.Count > count Then _list.RemoveRange(count, _list.Count - count)
-            Do While _list.Count < count
-                _list.Add(New Row(_sheet, _defaultHeight))
-            Loop
+        Friend Sub New(sheet As SheetView, count As Integer, defaultHeight As Single)
+            MyBase.New(count, Function() New Row(sheet, defaultHeight))
         End Sub
     End Class
 
@@ -459,6 +441,15 @@ Namespace FarPoint.Win.Spread
                 y += _rows.Get(r).Height
             Next
             Return y
+        End Function
+
+        ' Width of the visible columns in sheet pixels.
+        Friend Function VisibleWidth() As Single
+            Dim w As Single = 0
+            For c As Integer = 0 To _columnCount - 1
+                If _columns.Get(c).Visible Then w += _columns.Get(c).Width
+            Next
+            Return w
         End Function
 
         ' Last row holding text in a visible column, or -1.
