@@ -40,9 +40,9 @@ Public Class SdcardReportFiles
         '   disable the copy button and set it enable when file is selected by the user
         Button1.Enabled = False
 
-        ' Mode 2 copies setup files from the location folder to the card; other modes list the
-        ' card's files for copying to the location.
-        If SDCardFileMode = 2 Then
+        ' SetupToSDCard copies setup files from the location folder to the card; other modes list
+        ' the card's files for copying to the location.
+        If SDCardFileMode = SetupToSDCard Then
             GroupBox1.Text = "Copy from Location:"
             Me.Text = "Copy Setup to SDCard"
             FileListBox1.Path = SetupFilePath & LocationName & "\"
@@ -77,9 +77,9 @@ DriveError:
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub DriveListBox1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DriveListBox1.SelectedIndexChanged
-        ' In mode 2 the file list stays on the location's setup folder, so a drive change must not
-        ' repoint it.
-        If SDCardFileMode = 0 Or SDCardFileMode = 1 Then
+        ' In SetupToSDCard mode the file list stays on the location's setup folder, so a drive
+        ' change must not repoint it.
+        If SDCardFileMode = ReportFromSDCard Or SDCardFileMode = SetupFromSDCard Then
             ' A drive entry containing "\\" is used as it stands; other entries get a trailing
             ' backslash so file names can be appended directly.
             FileListBox1.Path = DriveListBox1.Drive & IIf(InStr(DriveListBox1.Drive, "\\") > 0, "", "\")
@@ -123,7 +123,7 @@ DriveError:
             Exit Sub
         End If
 
-        If SDCardFileMode = 2 Then
+        If SDCardFileMode = SetupToSDCard Then
             CopyFile(SetupFilePath & LocationName & "\" & FileListBox1.SelectedItem, DriveListBox1.Drive & IIf(InStr(DriveListBox1.Drive, "\\") > 0, "", "\") & FileListBox1.SelectedItem, myStyle, MyCancel)
             SelectReportStatusLabel.Text = "File Copied"
         Else
@@ -166,7 +166,7 @@ DriveError:
 
     ''' <summary>
     ''' Location combo box Change Event: the chosen location becomes the current one as on the
-    ''' main window, and in mode 2 its setup files are listed
+    ''' main window, and in SetupToSDCard mode its setup files are listed
     ''' </summary>
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
@@ -174,7 +174,7 @@ DriveError:
     Private Sub ComboBox1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox1.SelectedIndexChanged
         If LoadingSkipUpdates Then Exit Sub
         Main.ComboBox1.SelectedIndex = ComboBox1.SelectedIndex
-        If SDCardFileMode = 2 Then FileListBox1.Path = SetupFilePath & LocationName & "\"
+        If SDCardFileMode = SetupToSDCard Then FileListBox1.Path = SetupFilePath & LocationName & "\"
     End Sub
 
     ''' <summary>
