@@ -245,15 +245,14 @@ MkDirs:
         Dim newTime As Double
 
         ' Times are "hh:mm" with optional ":ss" in columns 7-8, else Val reads 0 there.
-        ' sBlendIncrement is 12 and serves as the PM offset. "12:15 AM" gives (-12+12)*3600+15*60
-        ' = 900, and "02:30 PM" gives (12+2)*3600+30*60 = 52200. "00:00 AM" and "00:00 PM" return
-        ' -1, marking an unused shift.
+        ' "12:15 AM" gives (-12+12)*3600+15*60 = 900, and "02:30 PM" gives (12+2)*3600+30*60 =
+        ' 52200. "00:00 AM" and "00:00 PM" return -1, marking an unused shift.
         If convTime <> "00:00 PM" And convTime <> "00:00 AM" Then
 
             If InStr(convTime, "AM") > 0 Then
                 newTime = IIf(Mid(convTime, 1, 2) = "12", -12, 0)
             ElseIf InStr(convTime, "PM") > 0 Then
-                newTime = IIf(Mid(convTime, 1, 2) = "12", 0, sBlendIncrement)
+                newTime = IIf(Mid(convTime, 1, 2) = "12", 0, 12)
             End If
 
             newTime = newTime + Val(Mid(convTime, 1, 2))
@@ -375,8 +374,8 @@ MkDirs:
         Blendtime = Mid(newname, 1, 2)
         Blendtime = Blendtime + Mid(newname, 4, 2)
         Blendtime = Blendtime + Mid(newname, 7, 2)
-        Blendtime = Blendtime & "_" & Mid(newname, sFormulaName, 2)
-        Blendtime = Blendtime + Mid(newname, sPumpParts, 2)
+        Blendtime = Blendtime & "_" & Mid(newname, 10, 2)
+        Blendtime = Blendtime + Mid(newname, 13, 2)
         Blendtime = Blendtime + Mid(newname, 16, 2)
         Blendtime = Blendtime & "_"
 
