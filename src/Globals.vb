@@ -279,16 +279,16 @@ MkDirs:
 
         infile = FreeFile()
 
-        FileOpen(infile, AppPath & "Forms.txt", (OpenMode.Input))
+        FileOpen(infile, AppPath & "Forms.txt", OpenMode.Input)
 
         outfile = FreeFile()
-        FileOpen(outfile, AppPath & "Forms.ini", (OpenMode.Output))
+        FileOpen(outfile, AppPath & "Forms.ini", OpenMode.Output)
 
         Do While Not EOF(infile)
 
             t = LineInput(infile)
             For i = 1 To Len(t)
-                crypt = (Mid(t, i, 1))
+                crypt = Mid(t, i, 1)
                 ' Each digit character becomes the control character of the same code ('7' to
                 ' Chr(7)). ConvertBinNumtoAscii undoes this.
                 If crypt >= "0" And crypt <= "9" Then
@@ -334,7 +334,6 @@ MkDirs:
         Dim lines_rd As Double
         Dim infile As Integer
         Dim newname As String
-        Dim newname_report As String
 
         newname = ""
 
@@ -358,7 +357,7 @@ MkDirs:
             ' Only the 20th line counted (index 19) is used. A "TEST" line is replaced by its
             ' successor without being counted.
             Select Case lines_rd
-                Case (19)
+                Case 19
                     newname = Trim(textline)
                     Exit While
             End Select
@@ -379,9 +378,7 @@ MkDirs:
         Blendtime = Blendtime + Mid(newname, 16, 2)
         Blendtime = Blendtime & "_"
 
-        newname_report = Blendtime & filename
-
-        Return newname_report
+        Return Blendtime & filename
 
     End Function
 
@@ -392,7 +389,7 @@ MkDirs:
 
         ' DriveFormat can only be read on a ready drive. The result reads like "Removable,FAT32".
         If di.IsReady Then
-            dn = di.DriveType.ToString & "," & di.DriveFormat.ToString
+            dn = di.DriveType.ToString & "," & di.DriveFormat
         Else
             dn = "Drive not ready"
         End If

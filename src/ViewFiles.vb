@@ -40,7 +40,6 @@ Public Class ViewFiles
         ListBox1.Items.Clear()
         count = 0
         For Each FileName In My.Computer.FileSystem.GetFiles(SetupFilePath & Trim(LocationName))
-            FileName = FileName
             ' Mid is 1-based, and +2 skips the folder path plus its backslash. For the folder
             ' "C:\Setup\Farm" (13 characters), "C:\Setup\Farm\A.txt" becomes "A.txt".
             FileName = Mid(FileName, Len(SetupFilePath & Trim(LocationName)) + 2)
@@ -73,7 +72,6 @@ Public Class ViewFiles
         ListBox2.Items.Clear()
         count = 0
         For Each FileName In My.Computer.FileSystem.GetFiles(ReportFilePath & Trim(LocationName))
-            FileName = FileName
             FileName = Mid(FileName, Len(ReportFilePath & Trim(LocationName)) + 2)
             If count > UBound(ReportFile) Then ReDim Preserve ReportFile(count)
             ReportFile(count) = FileName
@@ -101,7 +99,6 @@ Public Class ViewFiles
         ListBox3.Items.Clear()
         count = 0
         For Each FileName In My.Computer.FileSystem.GetFiles(ExcelFilePath & Trim(LocationName))
-            FileName = FileName
             FileName = Mid(FileName, Len(ExcelFilePath & Trim(LocationName)) + 2)
             If count > UBound(ExcelFile) Then ReDim Preserve ExcelFile(count)
             ExcelFile(count) = FileName
@@ -165,8 +162,7 @@ Public Class ViewFiles
             ' Late-bound, so it needs Excel installed and fails at run time otherwise. The
             ' instance is left open for the user.
             excel = CreateObject("Excel.Application")
-            Dim books = excel.WorkBooks
-            books.Open(ExcelFilePath & LocationName & "\" & ReportFileName)
+            excel.WorkBooks.Open(ExcelFilePath & LocationName & "\" & ReportFileName)
             excel.Visible = True
         End If
     End Sub
