@@ -130,7 +130,7 @@ Module Globals
     Public Sub MainLocations()
 
         InitLocations()
-        LoadMainLocationLocations()
+        LoadMainLocations()
         GetCurrentLocation()
 
         ' Overrides the text left by the reload with the saved current location.
@@ -139,7 +139,7 @@ Module Globals
 
     End Sub
 
-    Public Sub LoadMainLocationLocations()
+    Public Sub LoadMainLocations()
 
         Dim i As Short
 

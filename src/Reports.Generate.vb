@@ -6,9 +6,9 @@ Partial Public Class Reports
 	
 	
 	Private Sub GenerateReports()
-        Dim DirectoryCount As Integer
-        Dim NewestChart As FarPoint.Win.Spread.Model.CellRange
-        Dim OldestChart As FarPoint.Win.Spread.Model.CellRange
+        Dim FileCount As Integer
+        Dim DailyDateRange As FarPoint.Win.Spread.Model.CellRange
+        Dim DailyVolumeRange As FarPoint.Win.Spread.Model.CellRange
         Dim TempReportFiles(100) As String
         ReportError = False
         On Error GoTo ReportReadError
@@ -63,24 +63,24 @@ Partial Public Class Reports
 
         Line = 0
         TS = 0
-        DirectoryCount = 0
+        FileCount = 0
         SerialNumber = ""
-        Dim DirTemp As String
-        DirTemp = ReportFileName
+        Dim FileList As String
+        FileList = ReportFileName
 
-        If InStr(DirTemp, ",") > 0 Then
-            Do While InStr(DirTemp, ",")
-                i = InStr(DirTemp, ",")
-                TempReportFiles(DirectoryCount) = Mid(DirTemp, 1, i - 1)
-                DirTemp = Mid(DirTemp, i + 1, Len(DirTemp) - i)
-                DirectoryCount = DirectoryCount + 1
+        If InStr(FileList, ",") > 0 Then
+            Do While InStr(FileList, ",")
+                i = InStr(FileList, ",")
+                TempReportFiles(FileCount) = Mid(FileList, 1, i - 1)
+                FileList = Mid(FileList, i + 1, Len(FileList) - i)
+                FileCount = FileCount + 1
             Loop
         Else
-            TempReportFiles(DirectoryCount) = DirTemp
-            DirectoryCount = 1
+            TempReportFiles(FileCount) = FileList
+            FileCount = 1
         End If
 
-        For FileIndex As Integer = 0 To DirectoryCount - 1
+        For FileIndex As Integer = 0 To FileCount - 1
 
             FileNumber1 = FreeFile
             FileOpen(FileNumber1, ReportFilePath & LocationName & "\" & TempReportFiles(FileIndex), OpenMode.Input)
@@ -289,9 +289,9 @@ Partial Public Class Reports
             End If
         Next i
 
-        NewestChart = FarPoint.Win.Spread.Model.CellRange.Parse("j1:j" & n)
-        OldestChart = FarPoint.Win.Spread.Model.CellRange.Parse("k1:k" & n)
-        FpSpread2_Sheet2_SpreadChart1.GenerateFromCellRanges(FpSpread2.Sheets(1), New FarPoint.Win.Spread.Model.CellRange() {NewestChart, OldestChart}, True)
+        DailyDateRange = FarPoint.Win.Spread.Model.CellRange.Parse("j1:j" & n)
+        DailyVolumeRange = FarPoint.Win.Spread.Model.CellRange.Parse("k1:k" & n)
+        FpSpread2_Sheet2_SpreadChart1.GenerateFromCellRanges(FpSpread2.Sheets(1), New FarPoint.Win.Spread.Model.CellRange() {DailyDateRange, DailyVolumeRange}, True)
 
         FpSpread2_Sheet1.Cells(1, 1).Text = FarmName
         FpSpread2_Sheet2.Cells(1, 1).Text = FarmName

@@ -122,7 +122,7 @@ Public Class ViewFiles
         ListBox3.ClearSelected()
     End Sub
 
-    Private Sub ListBox1_DoubleClick1(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListBox1.DoubleClick
+    Private Sub ListBox1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListBox1.DoubleClick
         ' With no selection this is Nothing, which VB compares equal to "", so no dialog opens.
         SetupFileName = ListBox1.SelectedItem
 
@@ -138,7 +138,7 @@ Public Class ViewFiles
         ListBox3.ClearSelected()
     End Sub
 
-    Private Sub ListBox2_DoubleClick1(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListBox2.DoubleClick
+    Private Sub ListBox2_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListBox2.DoubleClick
         ReportFileName = ListBox2.SelectedItem
 
         If ReportFileName <> "" Then
